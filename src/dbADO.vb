@@ -122,11 +122,11 @@ Public Class dbADO
         Try
             Dim cs As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & path & "\" & mdb & ";Jet OLEDB:Database Password= " & pwd & ""
             cat.Create(cs)
+            cat.ActiveConnection.close()
             result = "0"
         Catch ex As System.Runtime.InteropServices.COMException
             result = ex.Message
         End Try
-        cat.ActiveConnection.close()
         cat = Nothing
         Return result
     End Function
