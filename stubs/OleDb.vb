@@ -157,7 +157,11 @@ Namespace ADOX
             If IO.File.Exists(connection.FilePath) Then
                 Throw New Runtime.InteropServices.COMException("Database already exists.")
             End If
-            connection.Open(SqliteOpenMode.ReadWriteCreate)
+            Try
+                connection.Open(SqliteOpenMode.ReadWriteCreate)
+            Catch ex As SqliteException
+                Throw New Runtime.InteropServices.COMException(ex.Message)
+            End Try
             ActiveConnection = connection
         End Sub
     End Class

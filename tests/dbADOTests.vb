@@ -17,6 +17,7 @@ Public Class dbADOTests
         Assert.Equal("0", db.dbCreate(folder, "t.mdb", "pw"))
         Assert.True(IO.File.Exists(IO.Path.Combine(folder, "t.mdb")))
         Assert.Equal("Database already exists.", db.dbCreate(folder, "t.mdb", "pw"))
+        Assert.NotEqual("0", db.dbCreate(folder & "\none", "t.mdb", ""))
     End Sub
 
     <Fact>
