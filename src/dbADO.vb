@@ -51,21 +51,21 @@ Public Class dbADO
 
         'ex: sSql = "UPDATE Passed SET QuestionFolio =?, QuestionImage = ? WHERE Passed.[index] =" & x + 1
         If param <> "" Then
-            Dim spam, sparamtext As String()
-            spam = Split(param, "|")
+            Dim sparam, sparamtext As String()
+            sparam = Split(param, "|")
             sparamtext = Split(paramtext, "|")
 
             ' Passes only when both lists have the same count: with "a|b" and "x", UBound gives 1
             ' and 0, and (1+0)/2 = 0.5 is not 1.
-            If (UBound(spam) + UBound(sparamtext)) / 2 <> UBound(spam) Then
+            If (UBound(sparam) + UBound(sparamtext)) / 2 <> UBound(sparam) Then
                 dataExecute = "Parameter or Separator (|) missing"
                 Exit Function
             End If
 
-            For x As Integer = 0 To UBound(spam)
+            For x As Integer = 0 To UBound(sparam)
                 ' OLE DB binds parameters by position to the ? marks, so list order must match the
                 ' SQL; the names are not used for matching.
-                myCommand.Parameters.AddWithValue(spam(x), sparamtext(x))
+                myCommand.Parameters.AddWithValue(sparam(x), sparamtext(x))
             Next
         End If
 
