@@ -120,9 +120,9 @@ Public Class dbADO
         Dim result As String
 
         Try
-            Dim cs As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & path & "\" & mdb & ";Jet OLEDB:Database Password= " & pwd & ""
+            Dim cs As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & path & "\" & mdb & ";Jet OLEDB:Database Password= " & pwd
             cat.Create(cs)
-            cat.ActiveConnection.close()
+            cat.ActiveConnection.Close()
             result = "0"
         Catch ex As System.Runtime.InteropServices.COMException
             result = ex.Message
